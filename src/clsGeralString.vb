@@ -1,0 +1,33 @@
+Imports System.Text
+Module clsGeralString
+    Public Function RemoveAccents(ByVal cString As String) As String
+        Dim bytEncode As Byte()
+        Dim chars As Char()
+        Dim awesome As String = ""
+
+        ' The ASCII encoding turns every non-ASCII character into "?", so DEL (127) is the only
+        ' character dropped.
+        bytEncode = System.Text.Encoding.ASCII.GetBytes(cString)
+
+        chars = System.Text.Encoding.ASCII.GetChars(bytEncode)
+
+        For Each d As Char In chars
+            If AscW(d) < 127 Then
+                awesome += d
+            Else
+                If AscW(d) > 128 Then
+                    awesome += "_"
+                End If
+            End If
+        Next
+        Return awesome
+    End Function
+
+    ''' <summary>
+    ''' Counts non-overlapping matches: "a,b,c" with "," gives (5 - 3) / 1 = 2. An empty search
+    ''' throws.
+    ''' </summary>
+    Public Function getCount(ByVal source As String, ByVal search As String) As Integer
+        Return (source.Length - source.Replace(search, String.Empty).Length) / search.Length
+    End Function
+End Module
