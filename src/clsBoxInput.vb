@@ -193,7 +193,7 @@ Public Class clsBoxInput
             .Visible = True
         End With
     End Sub
-    Public Function fnAddInputText(ByVal strId As String, ByVal strName As String, ByVal strDefaultValue As String) As TextBox
+    Public Function fnAddInputText(ByVal strId As String, Optional ByVal strName As String = "", Optional ByVal strDefaultValue As String = "") As TextBox
         Dim objLabel As New Label
         Dim objTextbox As New TextBox
         AddHandler objTextbox.KeyPress, AddressOf fnKeyEnter
@@ -353,7 +353,7 @@ Public Class clsBoxInput
             MessageBox.Show("no se reconoce el tipo de objeto", "error en: fnFormatHHMMSS", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
     End Sub
-    Public Function fnAddLabel(ByVal strId As String, ByVal strName As String, ByVal strDefaultValue As String) As clsBoxInput
+    Public Function fnAddLabel(Optional ByVal strId As String = "", Optional ByVal strName As String = "", Optional ByVal strDefaultValue As String = "") As clsBoxInput
         Dim lblData As New Label
         Dim lblName As New Label
         grpMain.Controls.Add(lblData)

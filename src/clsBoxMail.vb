@@ -137,6 +137,10 @@ Public Class clsBoxMail
     Public Function Enviar() As Boolean
         Try
             envio.EnableSsl = False
+            ' Mono's SmtpClient reads an attachment's stream from where the last send left it.
+            For Each adjunto As Attachment In myMail.Attachments
+                adjunto.ContentStream.Position = 0
+            Next
             envio.Send(myMail)
             Return True
         Catch ex As Exception

@@ -425,7 +425,7 @@ Public Class clsContactoAdmin
             .fnAddMenuHandler("&Nuevo...", AddressOf Grupo_Admin_Nuevo)
             .fnAddButtonOkCancel()
 
-            Dim key As String = .fnSelect("select id, Nombre from contacto_grupo order by nombre", New List(Of Single)({0, 100}), "Grupos", "Grupos", "", "Nombre", True, fnErrorHandler:=DialogResult.Abort.ToString)
+            Dim key As String = .fnSelect("select id, Nombre from contacto_grupo order by nombre", New List(Of Single)({0, 100}), "Grupos", "Grupos", "", "Nombre", True, idEscape:=DialogResult.Abort.ToString)
             If key = DialogResult.OK.ToString Then
                 If grdX.fnSelected Then
                     Return Grupo_Find_Id(grdX.fnGet("id"))

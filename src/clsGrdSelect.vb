@@ -32,6 +32,18 @@ Public Class clsGrdSelect
 
     Public Sub New(ByRef dbmX As clsDbm, ByVal bytWidthPercent As Byte, ByVal bytHeightPercent As Byte)
         MyBase.New(bytWidthPercent, bytHeightPercent)
+        fnInit(dbmX)
+    End Sub
+
+    ''' <summary>
+    ''' Keeps frmBoxInput's designer size.
+    ''' </summary>
+    Public Sub New(ByRef dbmX As clsDbm)
+        MyBase.New()
+        fnInit(dbmX)
+    End Sub
+
+    Private Sub fnInit(ByRef dbmX As clsDbm)
         KeyPreview = True
         '------- init objects and data
         myDbm = dbmX

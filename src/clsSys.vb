@@ -5,6 +5,15 @@ Public Class clsSys
     Public Config As configMail
 
     Private myConnectionString As String
+
+    Public Sub New(ByVal appName As String, ByVal connectionString As String)
+        myConnectionString = connectionString
+        DBM = New clsDbmOleDb(connectionString, AddressOf LogErrorTxt)
+        ContactoAdmin = New clsContactoAdmin(DBM)
+        Config = New configMail(appName)
+        Config.Load()
+    End Sub
+
     Public ReadOnly Property ConnectionString() As String
         Get
             Return myConnectionString

@@ -47,7 +47,7 @@ Public Class frmBoxInput
         End With
     End Sub
 
-    Public Sub fnHeader(ByVal strTitle As String, ByVal strSubtitle As String)
+    Public Sub fnHeader(ByVal strTitle As String, Optional ByVal strSubtitle As String = "")
         With Me
             .lblTitle.Text = strTitle
             .lblSubtitle.Text = strSubtitle
