@@ -2,7 +2,7 @@ Imports System.Windows.Forms.Screen
 
 ''' <summary>
 ''' Base dialog. The result is a string held in Tag: clicking a menu item or button that has no
-''' handler copies its Tag here and hides the form.
+''' handler copies its Tag here and ends the dialog.
 ''' </summary>
 Public Class frmBoxInput
 
@@ -67,7 +67,7 @@ Public Class frmBoxInput
             CType(myDlgBoxInput(frmBIsenderText.Value), frmBoxInput.dlgBoxInput).Invoke(Me, frmBIsenderText.Value)
         Else
             Me.Tag = (CType(sender, MenuItem)).Tag
-            Me.Hide()
+            Me.DialogResult = Windows.Forms.DialogResult.OK
         End If
 
     End Sub
@@ -99,7 +99,9 @@ Public Class frmBoxInput
             CType(myDlgBoxInput(frmBIsenderText.Value), frmBoxInput.dlgBoxInput).Invoke(Me, frmBIsenderText.Value)
         Else
             Me.Tag = CType(sender, Button).Tag
-            Me.Hide()
+            ' Ends the modal dialog through DialogResult: under Mono, Hide left the owner disabled.
+            ' Callers read Tag, not the DialogResult.
+            Me.DialogResult = Windows.Forms.DialogResult.OK
         End If
     End Sub
     Private myRButton, myLButton As New Collection

@@ -38,6 +38,7 @@ Public Class StartTests
                           box.grpMain.Controls("Retraso entre envíos (segundos)").Text = "0.2"
                           Click(box, "&Aceptar")
                       End Sub))
+            Assert.True(main.Enabled)
             Dim saved As New configMail("infoMail")
             saved.Load()
             Assert.Equal("127.0.0.1", saved.smtpServer)
