@@ -483,7 +483,7 @@ Public Class clsContactoAdmin
             '=============================================================================================================
             If grdS.fnSelected Then
                 Dim xxId As Integer = grdS.fnGet("id")
-                Dim xxNombre As String = grdS.fnGet("nombre")
+                Dim xxNombre As String = grdS.fnGet("Nombre")
                 If MessageBox.Show("¿ Desea eliminar el Grupo:[" + xxNombre + "] y todos los contactos asociados ?", "Eliminar", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     ' Contacts are deleted before their group, so no contact is left pointing at a
                     ' removed grupo_id.

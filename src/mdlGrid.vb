@@ -37,8 +37,9 @@ Module mdlGrid
                     If .Columns(c).Visible Then
                         ' Each share comes from the width left after row headers (or 2 when
                         ' hidden), the scroll bar and 2 pixels. With a 600-pixel grid, 26-pixel
-                        ' headers and a 17-pixel scroll bar, 555 remain, so 20% gives 111.
-                        .Columns(c).Width = (.Width - CInt(IIf(.RowHeadersVisible, .RowHeadersWidth, 2)) - SystemInformation.VerticalScrollBarWidth - 2) * lstColWidth(c) / 100
+                        ' headers and a 17-pixel scroll bar, 555 remain, so 20% gives 111. No
+                        ' width goes below the column's minimum (Mono throws where .NET raises it).
+                        .Columns(c).Width = Math.Max(.Columns(c).MinimumWidth, (.Width - CInt(IIf(.RowHeadersVisible, .RowHeadersWidth, 2)) - SystemInformation.VerticalScrollBarWidth - 2) * lstColWidth(c) / 100)
                         tw += .Columns(c).Width
                     End If
                 Next

@@ -97,11 +97,7 @@ Public Class MailTests
     <Fact>
     Public Sub CancelarInTheProgressWindowStopsSending()
         Assert.Equal("e-mails enviados: 1", Send(Contacts(5), "", False, 0.3, Enviar,
-            Function(top As Form)
-                If Not TypeOf top Is frmMailSender OrElse myServer.Received.IsEmpty Then Return False
-                Click(top, "&Cancelar")
-                Return True
-            End Function))
+            Function(top As Form) If(TypeOf top Is frmMailSender AndAlso Not myServer.Received.IsEmpty, Sub() Click(top, "&Cancelar"), Nothing)))
         Assert.Equal({"c1@correo.example"}, Recipients())
     End Sub
 

@@ -1,27 +1,38 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Drives the windows a job opens, as a user would: a timer on the job's own thread hands the
-''' newest visible window to each step in turn, until the step says it has acted on it.
+''' Drives the windows a job opens, as a user would: a timer on the job's own thread shows the
+''' newest visible window to each step in turn; a step that fits it hands back what to do there.
 ''' </summary>
 Public Module Ui
-    Public Delegate Function Stepper(ByVal top As Form) As Boolean
+    Public Delegate Function Stepper(ByVal top As Form) As Action
 
     Public Sub Drive(ByVal job As Action, ByVal ParamArray steps As Stepper())
         Dim queue As New Queue(Of Stepper)(steps)
         Dim failure As Exception = Nothing
         Dim started As DateTime = Now
+        Dim pending As Boolean = False
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
                 Dim top As Form = TopForm()
-                If top Is Nothing Then Return
+                If top Is Nothing OrElse pending Then Return
                 If failure Is Nothing AndAlso queue.Count > 0 AndAlso (Now - started).TotalSeconds < 60 Then
-                    Try
-                        If queue.Peek()(top) Then queue.Dequeue()
-                    Catch ex As Exception
-                        failure = ex
-                    End Try
+                    Dim act As Action = queue.Peek()(top)
+                    If act Is Nothing Then Return
+                    queue.Dequeue()
+                    ' Done from the message loop, not inside the tick (Mono fires no tick while one
+                    ' runs), so that the steps after it can drive a dialog it opens.
+                    pending = True
+                    top.BeginInvoke(New Action(
+                        Sub()
+                            pending = False
+                            Try
+                                act()
+                            Catch ex As Exception
+                                If failure Is Nothing Then failure = ex
+                            End Try
+                        End Sub))
                 ElseIf top.Modal Then
                     ' Something went wrong: end the job rather than hang.
                     If failure Is Nothing Then failure = New Exception("window left open: " & top.Text & " " & MessageText(top))
@@ -56,45 +67,44 @@ Public Module Ui
     Public Function Answer(ByVal expected As String, ByVal result As DialogResult, Optional ByVal seen As List(Of String) = Nothing) As Stepper
         Return Function(top As Form)
                    Dim text As String = MessageText(top)
-                   If text Is Nothing Then Return False
-                   Assert.Contains(expected, text)
-                   If seen IsNot Nothing Then seen.Add(text)
-                   top.DialogResult = result
-                   Return True
+                   If text Is Nothing Then Return Nothing
+                   Return Sub()
+                              Assert.Contains(expected, text)
+                              If seen IsNot Nothing Then seen.Add(text)
+                              top.DialogResult = result
+                          End Sub
                End Function
     End Function
 
-    ''' <summary>A step that acts on the first window of type T.</summary>
-    Public Function OnForm(Of T As Form)(ByVal act As Action(Of T)) As Stepper
+    ''' <summary>A step on the newest window of type T (with this title, where one is given).</summary>
+    Public Function OnForm(Of T As Form)(ByVal act As Action(Of T), Optional ByVal title As String = Nothing) As Stepper
         Return Function(top As Form)
-                   If Not TypeOf top Is T Then Return False
-                   act(CType(top, T))
-                   Return True
+                   If Not TypeOf top Is T OrElse (title IsNot Nothing AndAlso top.Text <> title) Then Return Nothing
+                   Return Sub() act(CType(top, T))
                End Function
     End Function
-
-    ''' <summary>Clicks the button with this text once the step has returned, as a user's click comes.</summary>
-    Public Sub Click(ByVal owner As Control, ByVal text As String)
-        Dim target As Button = Find(Of Button)(owner, Function(b) b.Text = text)
-        Assert.NotNull(target)
-        owner.BeginInvoke(New Action(AddressOf target.PerformClick))
-    End Sub
-
-    ''' <summary>Clicks the dialog's menu item with this text.</summary>
-    Public Sub Menu(ByVal owner As Form, ByVal text As String)
-        Dim target As MenuItem = owner.Menu.MenuItems(0).MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = text)
-        owner.BeginInvoke(New Action(AddressOf target.PerformClick))
-    End Sub
 
     ''' <summary>A step that picks this file in the open-file dialog (Mono draws it as a form of its own).</summary>
     Public Function ChooseFile(ByVal path As String) As Stepper
         Return Function(top As Form)
-                   If top.GetType().Name <> "DialogForm" Then Return False
-                   Find(Of ComboBox)(top, Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-                   Click(top, Find(Of Button)(top, Function(b) b.Text.Replace("&", "") = "Open").Text)
-                   Return True
+                   If top.GetType().Name <> "DialogForm" Then Return Nothing
+                   Return Sub()
+                              Find(Of ComboBox)(top, Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                              Find(Of Button)(top, Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                          End Sub
                End Function
     End Function
+
+    Public Sub Click(ByVal owner As Control, ByVal text As String)
+        Dim target As Button = Find(Of Button)(owner, Function(b) b.Text = text)
+        Assert.NotNull(target)
+        target.PerformClick()
+    End Sub
+
+    ''' <summary>Clicks the dialog's menu item with this text.</summary>
+    Public Sub Menu(ByVal owner As Form, ByVal text As String)
+        owner.Menu.MenuItems(0).MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = text).PerformClick()
+    End Sub
 
     Public Function Find(Of T As Control)(ByVal parent As Control, ByVal match As Func(Of T, Boolean)) As T
         For Each child As Control In parent.Controls
