@@ -49,4 +49,27 @@ Public Class StartTests
             Assert.Equal(0.2!, saved.retardo)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub RegistrarWithAWrongKeyOrCancelarStaysUnregistered()
+        Dim keyFile As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "iMAIL.key")
+        Dim codes As New List(Of String)
+        Using main As frmMain = StartMain()
+            Drive(Sub() main.btnRegistrar.PerformClick(),
+                  OnForm(Of clsBoxInput)(Sub(b)
+                                             codes.AddRange(From l In b.grpMain.Controls.OfType(Of Label)() Where l.BorderStyle = BorderStyle.Fixed3D AndAlso l.Text <> "" Select l.Text)
+                                             b.grpMain.Controls("0").Text = "AAAAA"
+                                             Click(b, "&Aceptar")
+                                         End Sub, "infoBOX - Registración"),
+                  Answer("producto sin registrar", DialogResult.OK))
+            Assert.Equal(5, codes.Count)
+            Assert.All(codes, Sub(code) Assert.Equal(5, code.Length))
+            Assert.False(IO.File.Exists(keyFile))
+            Drive(Sub() main.btnRegistrar.PerformClick(),
+                  OnForm(Of clsBoxInput)(Sub(b) Click(b, "&Cancelar"), "infoBOX - Registración"),
+                  Answer("producto sin registrar", DialogResult.OK))
+            Assert.False(IO.File.Exists(keyFile))
+            Assert.True(main.Enabled)
+        End Using
+    End Sub
 End Class
