@@ -6,11 +6,12 @@ Imports Mono.Data.Sqlite
 ''' </summary>
 Public Module Db
     Private ReadOnly myFolder As String = AppDomain.CurrentDomain.BaseDirectory
+    Private ReadOnly myFile As String = IO.Path.Combine(myFolder, "base2010.mdb")
     ''' <summary>As frmMain builds it.</summary>
     Public ReadOnly ConnectionString As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & myFolder & "\base2010.mdb"
 
     Public Sub Fresh(ByVal ParamArray inserts As String())
-        IO.File.Delete(IO.Path.Combine(myFolder, "base2010.mdb"))
+        IO.File.Delete(myFile)
         Execute(IO.File.ReadAllText(IO.Path.Combine(myFolder, "base2010.sql")))
         For Each sql As String In inserts
             Execute(sql)
@@ -18,7 +19,7 @@ Public Module Db
     End Sub
 
     Private Sub Execute(ByVal sql As String)
-        Using connection As New SqliteConnection("Data Source=" & IO.Path.Combine(myFolder, "base2010.mdb"))
+        Using connection As New SqliteConnection("Data Source=" & myFile)
             connection.Open()
             Using command As New SqliteCommand(sql, connection)
                 command.ExecuteNonQuery()
@@ -29,7 +30,7 @@ Public Module Db
     ''' <summary>Each row of the query as its values joined by "|".</summary>
     Public Function Rows(ByVal sql As String) As List(Of String)
         Dim result As New List(Of String)
-        Using connection As New SqliteConnection("Data Source=" & IO.Path.Combine(myFolder, "base2010.mdb"))
+        Using connection As New SqliteConnection("Data Source=" & myFile)
             connection.Open()
             Using reader As SqliteDataReader = New SqliteCommand(sql, connection).ExecuteReader()
                 While reader.Read()
