@@ -70,8 +70,9 @@ Public Class clsGrdSelect
             .AllowUserToAddRows = False
             .AllowUserToDeleteRows = False
             ' Users never edit cells, so typed characters reach the type-ahead search instead of
-            ' opening an editor.
+            ' opening an editor. Mono still begins an edit on a keystroke unless the grid is ReadOnly.
             .EditMode = DataGridViewEditMode.EditProgrammatically
+            .ReadOnly = True
             .Visible = True
         End With
         '------ refresh

@@ -105,6 +105,25 @@ Public Class ContactosTests
         Assert.Equal("1" & vbTab & "Beto" & vbTab & "beto@correo.example" & vbTab & vbCr & "2" & vbTab & "Carla" & vbTab & "carla@correo.example" & vbTab & vbCr, Clipboard.GetText())
     End Sub
 
+    <Fact>
+    Public Sub TypingTheFirstLettersOfANameSelectsThatContact()
+        Fresh(Grupos, Contactos)
+        Dim sys As New clsSys("infoMail", ConnectionString)
+        Drive(Sub() sys.ContactoAdmin.AdminDialog_GrupoActivo(1, True, False, 0),
+              OnGrid("Contactos", Sub(g)
+                                      Pick(g, "Beto")
+                                      Find(Of DataGridView)(g, Function(v) True).Focus()
+                                      Process.Start("xdotool", "windowfocus " & g.Handle.ToInt64() & " type ca").WaitForExit()
+                                  End Sub),
+              OnGrid("Contactos", Sub(g)
+                                      Dim view As DataGridView = Find(Of DataGridView)(g, Function(v) True)
+                                      Assert.False(view.IsCurrentCellInEditMode)
+                                      Assert.Equal("Carla", view.CurrentRow.Cells("Nombre").Value)
+                                      Assert.Equal({"Beto", "Carla"}, Names(g))
+                                      Click(g, "&Cerrar")
+                                  End Sub))
+    End Sub
+
     ''' <summary>frmMain as the tests start it, sending through the SMTP server on loopback.</summary>
     Private Shared Function StartMainOnLoopback() As frmMain
         Dim config As New configMail("infoMail")
