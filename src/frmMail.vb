@@ -3,7 +3,6 @@ Imports System.Net.Mail
 ''' Redacta un e-mail y lo envía, uno por contacto, con un solo clsBoxMail.
 ''' </summary>
 Public Class frmMail
-    Private myConnectionString As String
     Private myRetardo As Single
     Private myContactList As List(Of clsContacto)
     Private myHtmPathname As String
@@ -15,7 +14,6 @@ Public Class frmMail
     ''' nombre del contacto cuando encabezado es True. Muestra la ventana en forma modal.
     ''' </summary>
     Public Sub fnInit(ByVal connectionString As String, ByVal smtpServer As String, ByVal smtpUser As String, ByVal smtpPass As String, ByVal fromMail As String, ByVal fromDisplayName As String, ByVal retardo As Single, ByVal contactList As List(Of clsContacto), ByVal htmPathname As String, ByVal encabezado As Boolean)
-        myConnectionString = connectionString
         myRetardo = retardo
         myContactList = contactList
         myHtmPathname = htmPathname
