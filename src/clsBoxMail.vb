@@ -107,17 +107,17 @@ Public Class clsBoxMail
         For Each mailSrc As String In fnMailSrc(mailHtmPathname)
             Select Case IO.Path.GetExtension(mailSrc).ToUpper
                 Case ".GIF"
-                    Dim resource As LinkedResource = New LinkedResource(IO.Path.GetDirectoryName(mailHtmPathname) & "\" & mailSrc.Substring(2), Net.Mime.MediaTypeNames.Image.Gif)
+                    Dim resource As LinkedResource = New LinkedResource(IO.Path.Combine(IO.Path.GetDirectoryName(mailHtmPathname), mailSrc), Net.Mime.MediaTypeNames.Image.Gif)
                     resource.ContentId = ResourceIds(mailSrc)
                     htmlView.LinkedResources.Add(resource)
 
                 Case ".JPG"
-                    Dim resource As LinkedResource = New LinkedResource(IO.Path.GetDirectoryName(mailHtmPathname) & "\" & mailSrc.Substring(2), Net.Mime.MediaTypeNames.Image.Jpeg)
+                    Dim resource As LinkedResource = New LinkedResource(IO.Path.Combine(IO.Path.GetDirectoryName(mailHtmPathname), mailSrc), Net.Mime.MediaTypeNames.Image.Jpeg)
                     resource.ContentId = ResourceIds(mailSrc)
                     htmlView.LinkedResources.Add(resource)
 
                 Case ".PNG"
-                    Dim resource As LinkedResource = New LinkedResource(IO.Path.GetDirectoryName(mailHtmPathname) & "\" & mailSrc.Substring(2), "image/png")
+                    Dim resource As LinkedResource = New LinkedResource(IO.Path.Combine(IO.Path.GetDirectoryName(mailHtmPathname), mailSrc), "image/png")
                     resource.ContentId = ResourceIds(mailSrc)
                     htmlView.LinkedResources.Add(resource)
 

@@ -5,9 +5,10 @@ Module clsGeralString
         Dim chars As Char()
         Dim awesome As String = ""
 
-        ' The ASCII encoding turns every non-ASCII character into "?", so DEL (127) is the only
+        ' Accents are split off their letters (FormD) and dropped first, so "é" gives "e". The ASCII
+        ' encoding turns every other non-ASCII character into "?", so DEL (127) is the only
         ' character dropped.
-        bytEncode = System.Text.Encoding.ASCII.GetBytes(cString)
+        bytEncode = System.Text.Encoding.ASCII.GetBytes(cString.Normalize(NormalizationForm.FormD).Where(Function(c) Globalization.CharUnicodeInfo.GetUnicodeCategory(c) <> Globalization.UnicodeCategory.NonSpacingMark).ToArray())
 
         chars = System.Text.Encoding.ASCII.GetChars(bytEncode)
 

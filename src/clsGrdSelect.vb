@@ -315,7 +315,8 @@ Public Class clsGrdSelect
 
         UseWaitCursor = False
         Clipboard.Clear()
-        Clipboard.SetText(strbu.ToString())
+        ' SetText refuses an empty text: an empty grid leaves the clipboard cleared.
+        If strbu.Length > 0 Then Clipboard.SetText(strbu.ToString())
         MessageBox.Show("Proceso satisfactorio", "Copiar", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 

@@ -137,8 +137,8 @@ Public Class clsDbmOleDb
     End Function
     Overrides Function Fecha(dtFechaX As Date) As String
         'devuelve el valor de la fecha encerrada entre numerales(#), apropiado para ser
-        'insertado directamente en la cadena sql
-        Return "#" & dtFechaX.ToShortDateString & "#"
+        'insertado directamente en la cadena sql; Access lee el literal como mes/dia/año
+        Return "#" & dtFechaX.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#"
     End Function
 
     Overrides Function TextoSql(textoX As String) As String
@@ -220,6 +220,7 @@ Public Class clsDbmSqlClient
             End If
         Catch ex As Exception
             myLogError(ex.Message & ":" & strSql, "clsDbmSqlClient.TrExeNonQuery")
+            Throw
         End Try
 
     End Function
@@ -227,6 +228,7 @@ Public Class clsDbmSqlClient
     Public Overrides Sub TrCommit()
         Try
             myTrCmd.Transaction.Commit()
+            myTrCnn.Close()
             myTrCnn = Nothing
         Catch ex As Exception
             myLogError(ex.ToString, "clsDbmSqlCliente.TrCommit")
@@ -235,12 +237,14 @@ Public Class clsDbmSqlClient
             Catch ex2 As Exception
                 myLogError(ex.ToString, "clsDbmSqlClient.TrCommit/Rollback")
             End Try
+            myTrCnn.Close()
         End Try
         myTrActive = False
     End Sub
 
     Public Overrides Sub TrRollback()
         myTrCmd.Transaction.Rollback()
+        myTrCnn.Close()
         myTrCnn = Nothing
         myTrActive = False
     End Sub
@@ -254,6 +258,7 @@ Public Class clsDbmSqlClient
             End Using
         Catch ex As Exception
             myLogError(ex.Message & ":" & strSql, "clsDbmSqlClient.ExeNonQuery")
+            Throw
         End Try
     End Function
 

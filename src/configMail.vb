@@ -34,7 +34,8 @@ Public Structure configMail
         SaveSetting(myAppName, myCntSection, myCntKeyPass, smtpPass)
         SaveSetting(myAppName, myCntSection, myCntKeyMail, fromMail)
         SaveSetting(myAppName, myCntSection, myCntKeyName, fromDisplayName)
-        SaveSetting(myAppName, myCntSection, myCntKeyDelay, retardo.ToString())
+        ' Written with '.' whatever the culture, as Val reads it back in Load.
+        SaveSetting(myAppName, myCntSection, myCntKeyDelay, retardo.ToString(Globalization.CultureInfo.InvariantCulture))
     End Sub
 
     ''' <summary>

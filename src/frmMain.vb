@@ -137,7 +137,7 @@ Public Class frmMain
             .fnAddInputText("&Contraseña (SMTP)", "&Contraseña (SMTP)", mySys.Config.smtpPass)
             .fnAddInputText("Correo &electrónico", "Correo &electrónico", mySys.Config.fromMail)
             .fnAddInputText("&Remitente", "&Remitente", mySys.Config.fromDisplayName)
-            .fnAddInputText("Retraso entre envíos (segundos)", "Retraso entre envíos (segundos)", mySys.Config.retardo.ToString)
+            .fnAddInputText("Retraso entre envíos (segundos)", "Retraso entre envíos (segundos)", mySys.Config.retardo.ToString(Globalization.CultureInfo.InvariantCulture))
 
             ' fnShowOkCancel returns text, so it is compared with the name of DialogResult.OK.
             If .fnShowOkCancel("Configuración") = DialogResult.OK.ToString Then

@@ -125,7 +125,7 @@ Module mdlBox
                 panelA.Controls.Add(btnIgnore)
             End If
 
-            If msgButtons = MessageBoxButtons.RetryCancel Then
+            If msgButtons = MessageBoxButtons.RetryCancel Or msgButtons = MessageBoxButtons.AbortRetryIgnore Then
                 Dim btnRetry As New Button
                 btnRetry.Font = gfont
                 btnRetry.Width = .Width * 0.2F

@@ -46,8 +46,9 @@ Module mdlGrid
                 c = 0
                 If tw > .ColumnCount * .Columns(0).MinimumWidth Then
                     ' Rounding can push the total past the available width. Pixels are removed one
-                    ' at a time, round-robin, from columns still above column 0's minimum width.
-                    Do While tw > .Width - CInt(IIf(.RowHeadersVisible, .RowHeadersWidth, 2)) - SystemInformation.VerticalScrollBarWidth - 2
+                    ' at a time, round-robin, from columns still above column 0's minimum width, and
+                    ' never below those minimums, however narrow the grid.
+                    Do While tw > .Width - CInt(IIf(.RowHeadersVisible, .RowHeadersWidth, 2)) - SystemInformation.VerticalScrollBarWidth - 2 AndAlso tw > .ColumnCount * .Columns(0).MinimumWidth
                         If .Columns(c).Width > .Columns(0).MinimumWidth Then
                             .Columns(c).Width -= 1
                             tw -= 1
@@ -68,7 +69,7 @@ Module mdlGrid
         With grdSeek
             If .Columns.Contains(strColumnName) Then
                 For r As Integer = 0 To .RowCount - 1
-                    If String.Compare(.Rows(r).Cells(strColumnName).Value.ToString, strValue, True) = 0 Then
+                    If String.Compare(Convert.ToString(.Rows(r).Cells(strColumnName).Value), strValue, True) = 0 Then
                         If blnCurrentCell Then .CurrentCell = .Rows(r).Cells(strColumnName)
                         Return r
                     End If

@@ -371,7 +371,7 @@ Module mdlSql
                         ts &= " where " & Me.GetSqlWhereRelation(le.Current.WhereRelation)
                     Case enmWhereType.Between
                         ' Both bounds are emitted exactly as given, like relation values.
-                        ts &= " where " & le.Current.WhereBetween.Field & " between " & _
+                        ts &= " where " & IIf(le.Current.WhereBetween.Table.Length > 0, le.Current.WhereBetween.Table & ".", "").ToString & le.Current.WhereBetween.Field & " between " & _
                             le.Current.WhereBetween.BetweenFrom & " and " & _
                             le.Current.WhereBetween.BetweenTo
                     Case Else
@@ -382,7 +382,7 @@ Module mdlSql
                         Case enmWhereType.Relation
                             ts &= " and " & Me.GetSqlWhereRelation(le.Current.WhereRelation)
                         Case enmWhereType.Between
-                            ts &= " and " & le.Current.WhereBetween.Field & " between " & _
+                            ts &= " and " & IIf(le.Current.WhereBetween.Table.Length > 0, le.Current.WhereBetween.Table & ".", "").ToString & le.Current.WhereBetween.Field & " between " & _
                                 le.Current.WhereBetween.BetweenFrom & " and " & _
                                 le.Current.WhereBetween.BetweenTo
                         Case Else

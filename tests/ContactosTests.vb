@@ -103,6 +103,12 @@ Public Class ContactosTests
               Answer("Proceso satisfactorio", DialogResult.OK),
               OnGrid("Contactos", Sub(g) Click(g, "&Cerrar")))
         Assert.Equal("1" & vbTab & "Beto" & vbTab & "beto@correo.example" & vbTab & vbCr & "2" & vbTab & "Carla" & vbTab & "carla@correo.example" & vbTab & vbCr, Clipboard.GetText())
+        ' A group with no contacts leaves the clipboard empty.
+        Drive(Sub() sys.ContactoAdmin.AdminDialog_GrupoActivo(9, True, False, 0),
+              OnGrid("Contactos", Sub(g) Menu(g, "Co&piar al portapapeles")),
+              Answer("Proceso satisfactorio", DialogResult.OK),
+              OnGrid("Contactos", Sub(g) Click(g, "&Cerrar")))
+        Assert.False(Clipboard.ContainsText())
     End Sub
 
     <Fact>

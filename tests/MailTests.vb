@@ -77,15 +77,17 @@ Public Class MailTests
     <Fact>
     Public Sub HtmlFileSendsThePageWithItsImageEmbedded()
         Dim page As String = IO.Path.Combine(myFolder, "oferta.htm")
-        IO.File.WriteAllText(page, "<html><body><p>Oferta</p><img src=""./logo.png""></body></html>")
+        IO.File.WriteAllText(page, "<html><body><p>Oferta</p><img src=""./logo.png""><img src=""pie.gif""></body></html>")
         IO.File.WriteAllBytes(IO.Path.Combine(myFolder, "logo.png"), {137, 80, 78, 71})
+        IO.File.WriteAllBytes(IO.Path.Combine(myFolder, "pie.gif"), {71, 73, 70, 56})
         Assert.Equal("e-mails enviados: 1", Send(Contacts(1), page, False, 0, Enviar))
         Dim mail As MimeKit.MimeMessage = myServer.Received.Single()
         Assert.Equal("Novedades", mail.Subject)
         Assert.Equal({"c1@correo.example"}, Recipients())
-        Assert.Equal("<html><body><p>Oferta</p><img src=""cid:img1""></body></html>", mail.HtmlBody)
+        Assert.Equal("<html><body><p>Oferta</p><img src=""cid:img1""><img src=""cid:img2""></body></html>", mail.HtmlBody)
         Dim image As MimeKit.MimePart = mail.BodyParts.OfType(Of MimeKit.MimePart)().Single(Function(p) p.ContentId = "img1")
         Assert.Equal("image/png", image.ContentType.MimeType)
+        Assert.Equal("image/gif", mail.BodyParts.OfType(Of MimeKit.MimePart)().Single(Function(p) p.ContentId = "img2").ContentType.MimeType)
     End Sub
 
     <Fact>

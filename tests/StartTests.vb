@@ -47,6 +47,16 @@ Public Class StartTests
             Assert.Equal("yo@correo.example", saved.fromMail)
             Assert.Equal("Remitente de prueba", saved.fromDisplayName)
             Assert.Equal(0.2!, saved.retardo)
+            ' Where the decimal separator is a comma, the delay shown and saved still reads back.
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-AR")
+            Try
+                Drive(Sub() main.btnConfig.PerformClick(), OnForm(Of clsBoxInput)(Sub(box) Click(box, "&Aceptar")))
+                saved.Load()
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Equal(0.2!, saved.retardo)
         End Using
     End Sub
 

@@ -37,6 +37,10 @@ Public Module Ui
                     ' Something went wrong: end the job rather than hang.
                     If failure Is Nothing Then failure = New Exception("window left open: " & top.Text & " " & MessageText(top))
                     top.DialogResult = DialogResult.Cancel
+                ElseIf failure IsNot Nothing Then
+                    ' A window the failed step left open, such as a progress window, hides the
+                    ' dialog beneath it.
+                    top.Hide()
                 End If
             End Sub
         timer.Start()
