@@ -166,6 +166,7 @@ Public Class clsBoxInput
             ' draws it, so it survives repaints.
             Me.myReference.Add(New stcPairPenLine(penReference, CInt(.Parent.Width * 0.5) + myMargin, .Top + CInt(.Height * 0.5), .Parent.Width - myMargin, .Top + CInt(.Height * 0.5)))
         End With
+        objGraphics.Dispose()
         Return Me
     End Function
     Public Sub fnAddInputCheckbox(ByVal strId As String, ByVal strName As String, ByVal blnDefaultValue As Boolean)

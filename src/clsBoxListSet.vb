@@ -16,7 +16,7 @@ Public Class clsBoxListSet(Of T)
         Dim sbuX As New System.Text.StringBuilder
         For itemX As Int32 = 0 To Me.Count - 1
             ' The separator goes only between items, never leading or trailing.
-            If sbuX.Length > 0 Then sbuX.Append(strSeparator)
+            If itemX > 0 Then sbuX.Append(strSeparator)
             sbuX.Append(Me.Item(itemX).ToString)
         Next
         Return sbuX.ToString

@@ -56,7 +56,7 @@ Public Class clsBoxMail
                 End If
 
                 dato = New System.IO.FileStream(opfArchivos.FileName, IO.FileMode.Open, IO.FileAccess.Read)
-                adjuntos = New Attachment(dato, opfArchivos.FileName)
+                adjuntos = New Attachment(dato, IO.Path.GetFileName(opfArchivos.FileName))
                 myMail.Attachments.Add(adjuntos)
 
                 Return opfArchivos.FileName
@@ -70,6 +70,10 @@ Public Class clsBoxMail
         End Try
     End Function
     Public Sub BorrarAdjuntos()
+        ' Disposing an attachment closes the file stream that AdjuntarDialog opened.
+        For Each adjunto As Attachment In myMail.Attachments
+            adjunto.Dispose()
+        Next
         myMail.Attachments.Clear()
     End Sub
 #End Region
@@ -91,7 +95,7 @@ Public Class clsBoxMail
         End With
     End Sub
     Public Sub RedactarHtm(mailAsunto As String, mailHtmPathname As String)
-        Dim htmlBody As String = New IO.StreamReader(mailHtmPathname).ReadToEnd
+        Dim htmlBody As String = IO.File.ReadAllText(mailHtmPathname)
         Dim ResourceIds As New Dictionary(Of String, String)
         Dim conta As Integer = 0
         For Each mailSrc As String In fnMailSrc(mailHtmPathname)

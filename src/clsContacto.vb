@@ -197,6 +197,7 @@ Public Class clsContactoAdmin
                 Do Until sre.EndOfStream
                     strLines.Add(sre.ReadLine)
                 Loop
+                sre.Close()
                 '+---------------------------------------------------------------------------------------------------
                 Dim lstImportOk As New List(Of stcImport)
                 Dim lstImportErr As New List(Of String)
@@ -322,7 +323,8 @@ Public Class clsContactoAdmin
                 .SetColumnSpan(lbx, 2)
             End With
             .Controls.Add(tlp)
-            Return .ShowDialog
+            fnAdminImportarDialog = .ShowDialog
+            .Dispose()
         End With
     End Function
 #End Region

@@ -213,9 +213,9 @@ Public Class clsDbmSqlClient
         Try
             If myTrActive Then
                 myTrCmd.CommandText = strSql
-                myTrCmd.ExecuteNonQuery()
+                TrExeNonQuery = myTrCmd.ExecuteNonQuery()
             Else
-                ExeNonQuery(strSql)
+                TrExeNonQuery = ExeNonQuery(strSql)
                 myLogError("no hay ninguna transacción activa:" & strSql, "clsDbmSqlClient.TrExeNonQuery")
             End If
         Catch ex As Exception
@@ -235,7 +235,7 @@ Public Class clsDbmSqlClient
             Try
                 myTrCmd.Transaction.Rollback()
             Catch ex2 As Exception
-                myLogError(ex.ToString, "clsDbmSqlClient.TrCommit/Rollback")
+                myLogError(ex2.ToString, "clsDbmSqlClient.TrCommit/Rollback")
             End Try
             myTrCnn.Close()
         End Try

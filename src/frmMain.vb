@@ -184,9 +184,10 @@ Public Class frmMain
                                 If (fnMailAdressCheck(myContacto.Email)) Then
                                     myContactoList.Add(myContacto)
                                 Else
-                                    ' Answering No leaves the handler and sends nothing, even for
-                                    ' addresses already accepted.
+                                    ' Answering No closes the progress window and leaves the handler,
+                                    ' sending nothing, even for addresses already accepted.
                                     If (MessageBox.Show("La direccion de e-mail [" & myContacto.Email & "] del contacto [" & myContactoGrupo.Nombre & "\" & myContacto.Nombre & "] no es válida" & vbCrLf & vbCrLf & "¿ Desea continuar ?", "verificación e-mail", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No) Then
+                                        .Dispose()
                                         Exit Sub
                                     End If
                                 End If

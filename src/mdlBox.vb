@@ -149,8 +149,9 @@ Module mdlBox
 
         End With
         ' The form is built fresh on every call and shown modally, so the call blocks until a
-        ' button is pressed.
-        Return newMessageBox.ShowDialog
+        ' button is pressed; it is disposed once closed.
+        fnBoxMsgBig = newMessageBox.ShowDialog
+        newMessageBox.Dispose()
     End Function
 
     Public Function fnBoxPing(hostNameOrAddress As String, timeOut As Integer) As Boolean

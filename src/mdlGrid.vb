@@ -46,10 +46,10 @@ Module mdlGrid
                 c = 0
                 If tw > .ColumnCount * .Columns(0).MinimumWidth Then
                     ' Rounding can push the total past the available width. Pixels are removed one
-                    ' at a time, round-robin, from columns still above column 0's minimum width, and
-                    ' never below those minimums, however narrow the grid.
+                    ' at a time, round-robin, from visible columns still above column 0's minimum
+                    ' width, and never below those minimums, however narrow the grid.
                     Do While tw > .Width - CInt(IIf(.RowHeadersVisible, .RowHeadersWidth, 2)) - SystemInformation.VerticalScrollBarWidth - 2 AndAlso tw > .ColumnCount * .Columns(0).MinimumWidth
-                        If .Columns(c).Width > .Columns(0).MinimumWidth Then
+                        If .Columns(c).Visible AndAlso .Columns(c).Width > .Columns(0).MinimumWidth Then
                             .Columns(c).Width -= 1
                             tw -= 1
                         End If

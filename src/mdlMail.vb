@@ -22,7 +22,7 @@ Module mdlMail
         Try
 
             Dim resultFiles As New List(Of String)
-            Dim htmlBody As String = New IO.StreamReader(htmPathname).ReadToEnd
+            Dim htmlBody As String = IO.File.ReadAllText(htmPathname)
             Dim posSrc, posSrcos, posSrcou As Integer
 
 
