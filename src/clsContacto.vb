@@ -535,21 +535,21 @@ End Class
 ''' PadreId 0 and an empty name.
 ''' </summary>
 Public Class clsContactoGrupo
-    Private myyAdmin As clsContactoAdmin
+    Private myAdmin As clsContactoAdmin
     Public Id As Integer
     Public PadreId As Integer
     Public Nombre As String
     Public Activo As Boolean
 
     Public Sub New(ByRef xxAdmin As clsContactoAdmin)
-        myyAdmin = xxAdmin
+        myAdmin = xxAdmin
         Id = 0
         Nombre = ""
         PadreId = 0
         Activo = True
     End Sub
     Public Function Guardar() As Integer
-        Id = myyAdmin.Grupo_Guardar(Me).Id
+        Id = myAdmin.Grupo_Guardar(Me).Id
         Return Id
     End Function
     Public Overrides Function ToString() As String

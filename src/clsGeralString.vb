@@ -3,7 +3,7 @@ Module clsGeralString
     Public Function RemoveAccents(ByVal cString As String) As String
         Dim bytEncode As Byte()
         Dim chars As Char()
-        Dim awesome As String = ""
+        Dim result As String = ""
 
         ' Accents are split off their letters (FormD) and dropped first, so "é" gives "e". The ASCII
         ' encoding turns every other non-ASCII character into "?", so DEL (127) is the only
@@ -14,14 +14,14 @@ Module clsGeralString
 
         For Each d As Char In chars
             If AscW(d) < 127 Then
-                awesome += d
+                result += d
             Else
                 If AscW(d) > 128 Then
-                    awesome += "_"
+                    result += "_"
                 End If
             End If
         Next
-        Return awesome
+        Return result
     End Function
 
     ''' <summary>

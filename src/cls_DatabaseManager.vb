@@ -74,19 +74,19 @@ Public Class clsDbmOleDb
 
     End Sub
     Public Function Reader(ByRef cnnX As OleDb.OleDbConnection, ByVal strSql As String) As OleDbDataReader
-        Dim command2 As New OleDbCommand(strSql, cnnX)
-        Return command2.ExecuteReader
+        Dim cmdX As New OleDbCommand(strSql, cnnX)
+        Return cmdX.ExecuteReader
     End Function
     Public Overrides Function GetTable(ByVal strSql As String) As DataTable
         Using cnnX As New OleDbConnection(myConnectionString)
-            Dim olddDataAdapterX As OleDbDataAdapter
+            Dim dataAdapterX As OleDbDataAdapter
             Dim dataSetX As New DataSet
 
             Application.UseWaitCursor = True
             Try
                 cnnX.Open()
-                olddDataAdapterX = New OleDbDataAdapter(strSql, cnnX)
-                olddDataAdapterX.Fill(dataSetX)
+                dataAdapterX = New OleDbDataAdapter(strSql, cnnX)
+                dataAdapterX.Fill(dataSetX)
                 cnnX.Close()
 
                 GetTable = dataSetX.Tables(0)
@@ -160,18 +160,18 @@ Public Class clsDbmSqlClient
     End Sub
 
     Public Overrides Function GetTable(ByVal strSql As String) As DataTable
-        Using cnn2 As SqlConnection = New SqlConnection(Me.myConnectionString)
-            Dim dataAdapter2 As SqlClient.SqlDataAdapter
-            Dim dataSet2 As New DataSet
+        Using cnnX As SqlConnection = New SqlConnection(Me.myConnectionString)
+            Dim dataAdapterX As SqlClient.SqlDataAdapter
+            Dim dataSetX As New DataSet
 
             Application.UseWaitCursor = True
             Try
-                cnn2.Open()
-                dataAdapter2 = New SqlClient.SqlDataAdapter(strSql, cnn2)
-                dataAdapter2.Fill(dataSet2)
-                cnn2.Close()
+                cnnX.Open()
+                dataAdapterX = New SqlClient.SqlDataAdapter(strSql, cnnX)
+                dataAdapterX.Fill(dataSetX)
+                cnnX.Close()
 
-                GetTable = dataSet2.Tables(0)
+                GetTable = dataSetX.Tables(0)
             Catch ex As Exception
                 MessageBox.Show(ex.Message.ToString, "error en: fnDbmGetTable", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GetTable = Nothing

@@ -23,18 +23,18 @@ Module mdlMail
 
             Dim resultFiles As New List(Of String)
             Dim htmlBody As String = IO.File.ReadAllText(htmPathname)
-            Dim posSrc, posSrcos, posSrcou As Integer
+            Dim posSrc, posSrcStart, posSrcEnd As Integer
 
 
             posSrc = htmlBody.IndexOf("src=", StringComparison.OrdinalIgnoreCase)
             Do While posSrc > -1
-                posSrcos = posSrc + 5
-                posSrcou = htmlBody.IndexOf("""", posSrcos + 1)
-                Dim resultFile As String = htmlBody.Substring(posSrcos, posSrcou - posSrcos)
+                posSrcStart = posSrc + 5
+                posSrcEnd = htmlBody.IndexOf("""", posSrcStart + 1)
+                Dim resultFile As String = htmlBody.Substring(posSrcStart, posSrcEnd - posSrcStart)
                 If Not resultFiles.Contains(resultFile) Then
                     resultFiles.Add(resultFile)
                 End If
-                posSrc = htmlBody.IndexOf("src=", posSrcou, StringComparison.OrdinalIgnoreCase)
+                posSrc = htmlBody.IndexOf("src=", posSrcEnd, StringComparison.OrdinalIgnoreCase)
             Loop
 
             Return resultFiles
