@@ -131,7 +131,7 @@ Public Class clsBoxInput
     ''' item takes the next stack position and the panel stretches down to it, so any field added in
     ''' between ends up inside the panel's area.
     ''' </summary>
-    Public Sub fnAddInputRadioItem(ByVal strId As String, ByVal strIdItem As String, ByVal strName As String, ByVal blnDefautValue As Boolean)
+    Public Sub fnAddInputRadioItem(ByVal strId As String, ByVal strIdItem As String, ByVal strName As String, ByVal blnDefaultValue As Boolean)
         Dim objItem As New RadioButton
         AddHandler objItem.KeyPress, AddressOf fnKeyEnter
         ' All items of one id share a panel, which makes them a single mutually exclusive group in
@@ -140,7 +140,7 @@ Public Class clsBoxInput
         With objItem
             .Name = strIdItem
             .Text = strName
-            .Checked = blnDefautValue
+            .Checked = blnDefaultValue
             ' fnHeightRequest works in grpMain coordinates. Subtracting the panel's Top converts
             ' the value to panel coordinates.
             .Top = fnHeightRequest(.Height) - .Parent.Top
@@ -280,10 +280,10 @@ Public Class clsBoxInput
     End Function
     Public Sub fnAddInputCheckList(ByVal xxId As String, ByVal xxName As String, ByVal xxItemsVisible As Integer)
         Dim objLabel As New Label
-        Dim objChekList As New CheckedListBox
-        AddHandler objChekList.KeyPress, AddressOf fnKeyEnter
-        grpMain.Controls.Add(objChekList)
-        With objChekList
+        Dim objCheckList As New CheckedListBox
+        AddHandler objCheckList.KeyPress, AddressOf fnKeyEnter
+        grpMain.Controls.Add(objCheckList)
+        With objCheckList
             .Name = xxId
             .Text = xxName
             ' Sized like the multiline text box, with one extra line beyond the visible items.
@@ -298,7 +298,7 @@ Public Class clsBoxInput
         With objLabel
             .Text = xxName
             .AutoSize = True
-            .Top = CInt(objChekList.Top + (objChekList.Height / 2) - (.Height / 2))
+            .Top = CInt(objCheckList.Top + (objCheckList.Height / 2) - (.Height / 2))
             .Left = CInt(.Parent.Width * 0.5) - .Width - myMargin
             .Visible = True
         End With
@@ -306,9 +306,9 @@ Public Class clsBoxInput
     ''' <summary>
     ''' The list is Sorted, so items may not keep the order in which they were added.
     ''' </summary>
-    Public Sub fnAddInputCheckListItem(ByVal xxId As String, ByVal xxObj As Object, ByVal xxChequed As Boolean)
+    Public Sub fnAddInputCheckListItem(ByVal xxId As String, ByVal xxObj As Object, ByVal xxChecked As Boolean)
         Dim objCheckList As CheckedListBox = grpMain.Controls(xxId)
-        objCheckList.Items.Add(xxObj, xxChequed)
+        objCheckList.Items.Add(xxObj, xxChecked)
         objCheckList = Nothing
     End Sub
     Private Sub fnFormatNumeric(ByVal sender As Object, ByVal e As EventArgs)

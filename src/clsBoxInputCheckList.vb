@@ -37,8 +37,8 @@ Partial Public Class clsBoxInputCheckList
             .Focus()
         End With
     End Sub
-    Public Sub fnAddItem(ByVal item As Object, ByVal blnCheched As Boolean)
-        myList.Items.Add(item, blnCheched)
+    Public Sub fnAddItem(ByVal item As Object, ByVal blnChecked As Boolean)
+        myList.Items.Add(item, blnChecked)
     End Sub
     ''' <summary>
     ''' Passing False returns the unchecked items instead. Each item is converted to T, which throws

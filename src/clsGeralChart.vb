@@ -5,7 +5,7 @@ Module clsGeralChart
     ''' Fills an existing chart as a single bar on a fixed 0 to 100 scale. The chart must already
     ''' have ChartAreas(0) and Series(0).
     ''' </summary>
-    Public Sub OpenBars(ByVal sgraph As Chart, ByVal _width As Integer, ByVal _height As Integer, ByVal BarValue As Integer, ByVal TopLabel As Label, ByVal middleLabel As Label, ByVal bottonLabel As Label, ByVal cor As Color)
+    Public Sub OpenBars(ByVal sgraph As Chart, ByVal _width As Integer, ByVal _height As Integer, ByVal BarValue As Integer, ByVal TopLabel As Label, ByVal middleLabel As Label, ByVal bottomLabel As Label, ByVal cor As Color)
 
         With sgraph
 
@@ -47,7 +47,7 @@ Module clsGeralChart
         ' Str puts a leading space before positive numbers, so 45 gives " 45 %".
         TopLabel.Text = Str(BarValue) + " " + "%"
         setTopLabel(TopLabel)
-        PrintReferLing(middleLabel, bottonLabel)
+        PrintReferLing(middleLabel, bottomLabel)
 
 
     End Sub
@@ -56,15 +56,15 @@ Module clsGeralChart
     ''' Scale labels sit at fixed pixel positions that ignore the _width and _height passed to
     ''' OpenBars.
     ''' </summary>
-    Private Sub PrintReferLing(ByVal middleLabel As Label, ByVal bottonLabel As Label)
+    Private Sub PrintReferLing(ByVal middleLabel As Label, ByVal bottomLabel As Label)
 
         middleLabel.Text = "50"
         middleLabel.Left = 54
         middleLabel.Top = 82
 
-        bottonLabel.Text = "0"
-        bottonLabel.Left = 54
-        bottonLabel.Top = 143
+        bottomLabel.Text = "0"
+        bottomLabel.Left = 54
+        bottomLabel.Top = 143
 
     End Sub
 
