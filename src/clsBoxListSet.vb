@@ -9,7 +9,7 @@ Public Class clsBoxListSet(Of T)
     ''' Example: items 1, 2, 3 give "(1, 2, 3)"; an empty list gives "()".
     ''' </summary>
     Public Function ToSet() As String
-        Return myLimitadorL & ToSecuence(", ") & myLimitadorR
+        Return myLimitadorL & ToSecuence(mySeparador) & myLimitadorR
     End Function
 
     Public Function ToSecuence(ByVal strSeparator As String) As String

@@ -22,7 +22,7 @@ Public Class frmMain
             ' below repeat the button state.
             If (Not fnCheckKey()) Then
                 btnRegistrar.Enabled = True
-                MessageBox.Show("producto sin registrar. cantidad máxima de envios: " & CStr(7), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show("producto sin registrar. cantidad máxima de envios: " & CStr(sysProductoNoRegistradoMailsMax), My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Else
                 btnRegistrar.Enabled = False
             End If
