@@ -153,7 +153,6 @@ Public Class clsBoxInput
     End Sub
     Public Function fnAddReference(ByVal strId As String, ByVal strName As String, ByVal penReference As Pen) As clsBoxInput
         Dim objLabel As New Label
-        Dim objGraphics As Graphics = grpMain.CreateGraphics
         grpMain.Controls.Add(objLabel)
         With objLabel
             .Name = strId
@@ -166,7 +165,6 @@ Public Class clsBoxInput
             ' draws it, so it survives repaints.
             Me.myReference.Add(New stcPairPenLine(penReference, CInt(.Parent.Width * 0.5) + myMargin, .Top + CInt(.Height * 0.5), .Parent.Width - myMargin, .Top + CInt(.Height * 0.5)))
         End With
-        objGraphics.Dispose()
         Return Me
     End Function
     Public Sub fnAddInputCheckbox(ByVal strId As String, ByVal strName As String, ByVal blnDefaultValue As Boolean)
@@ -388,7 +386,7 @@ Public Class clsBoxInput
         Return CType(grpMain.Controls(strId), CheckBox).Checked
     End Function
     Public Function fnGetText(ByVal strId As String) As String
-        Return grpMain.Controls(strId).Text.ToString
+        Return grpMain.Controls(strId).Text
     End Function
     Public Function fnGetItem(ByVal strId As String) As Object
         Return CType(grpMain.Controls(strId), ComboBox).SelectedItem

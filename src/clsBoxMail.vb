@@ -4,7 +4,7 @@ Public Class clsBoxMail
     Private myMail As New MailMessage()
     Private adjuntos As Attachment
     Private envio As New SmtpClient()
-    Private adaux, adaux1, auxdir, auxdir2, auxdir3, auxcc, auxcc2, auxcco, auxcco2 As String
+    Private adaux, auxdir, auxdir2, auxdir3, auxcc, auxcc2, auxcco, auxcco2 As String
     Private dato As System.IO.FileStream
     Private opfArchivos As New OpenFileDialog
     Public Sub New(strSmtpServer As String, strSmtpUser As String, strSmtpPass As String, strFromAdress As String, strFromDisplayName As String)
@@ -51,8 +51,7 @@ Public Class clsBoxMail
                 If adaux = "" Then
                     adaux = opfArchivos.FileName & "; "
                 Else
-                    adaux1 = opfArchivos.FileName & "; "
-                    Me.adaux += adaux1
+                    Me.adaux += opfArchivos.FileName & "; "
                 End If
 
                 dato = New System.IO.FileStream(opfArchivos.FileName, IO.FileMode.Open, IO.FileAccess.Read)

@@ -91,7 +91,7 @@ Public Class clsDbmOleDb
 
                 GetTable = dataSetX.Tables(0)
             Catch ex As Exception
-                MessageBox.Show(ex.Message.ToString, "error en: fnDbmGetTable", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(ex.Message, "error en: fnDbmGetTable", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GetTable = Nothing
             End Try
             Application.UseWaitCursor = False
@@ -173,7 +173,7 @@ Public Class clsDbmSqlClient
 
                 GetTable = dataSetX.Tables(0)
             Catch ex As Exception
-                MessageBox.Show(ex.Message.ToString, "error en: fnDbmGetTable", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(ex.Message, "error en: fnDbmGetTable", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GetTable = Nothing
             End Try
             Application.UseWaitCursor = False

@@ -112,7 +112,6 @@ Public Class frmBoxInput
     ''' </summary>
     Private Sub fnAddButton(ByRef colButton As Collection, ByVal strId As String, ByVal strText As String, ByVal blnAcceptButton As Boolean, ByVal blnCancelButton As Boolean, ByVal blnLeftToRight As Boolean, ByVal fnHandler As dlgBoxInput)
         Dim otBtnAdd, otBtnOld As Button
-        otBtnOld = New Button
         otBtnAdd = New Button
         Me.Controls.Add(otBtnAdd)
         With otBtnAdd

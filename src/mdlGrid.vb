@@ -33,7 +33,7 @@ Module mdlGrid
         With grdX
             If .ColumnCount > 0 Then
                 .RowHeadersWidth = SystemInformation.VerticalScrollBarWidth * 1.5
-                For c = 0 To CByte(.ColumnCount - 1)
+                For c = 0 To .ColumnCount - 1
                     If .Columns(c).Visible Then
                         ' Each share comes from the width left after row headers (or 2 when
                         ' hidden), the scroll bar and 2 pixels. With a 600-pixel grid, 26-pixel
