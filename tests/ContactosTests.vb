@@ -119,15 +119,20 @@ Public Class ContactosTests
               OnGrid("Contactos", Sub(g)
                                       Pick(g, "Beto")
                                       Find(Of DataGridView)(g, Function(v) True).Focus()
-                                      Process.Start("xdotool", "windowfocus " & g.Handle.ToInt64() & " type ca").WaitForExit()
+                                      Process.Start("xdotool", "windowfocus " & g.Handle.ToInt64() & " type ca").WaitForExit(10000)
                                   End Sub),
-              OnGrid("Contactos", Sub(g)
-                                      Dim view As DataGridView = Find(Of DataGridView)(g, Function(v) True)
-                                      Assert.False(view.IsCurrentCellInEditMode)
-                                      Assert.Equal("Carla", view.CurrentRow.Cells("Nombre").Value)
-                                      Assert.Equal({"Beto", "Carla"}, Names(g))
-                                      Click(g, "&Cerrar")
-                                  End Sub))
+              Function(top As Form)
+                  ' The keys reach the grid through X some time after xdotool ends: wait until the
+                  ' selection has left Beto (Drive fails the test if it never does).
+                  Dim view As DataGridView = Find(Of DataGridView)(top, Function(v) True)
+                  If view Is Nothing OrElse view.CurrentRow.Index = 0 Then Return Nothing
+                  Return Sub()
+                             Assert.False(view.IsCurrentCellInEditMode)
+                             Assert.Equal("Carla", view.CurrentRow.Cells("Nombre").Value)
+                             Assert.Equal({"Beto", "Carla"}, Names(top))
+                             Click(top, "&Cerrar")
+                         End Sub
+              End Function)
     End Sub
 
     ''' <summary>frmMain as the tests start it, sending through the SMTP server on loopback.</summary>
