@@ -98,16 +98,16 @@ Public Class ContactosTests
     Public Sub CopiarPutsTheRowsOnTheClipboard()
         Fresh(Grupos, Contactos)
         Dim sys As New clsSys("infoMail", ConnectionString)
-        Drive(Sub() sys.ContactoAdmin.AdminDialog_GrupoActivo(1, True, False, 0),
-              OnGrid("Contactos", Sub(g) Menu(g, "Co&piar al portapapeles")),
-              Answer("Proceso satisfactorio", DialogResult.OK),
-              OnGrid("Contactos", Sub(g) Click(g, "&Cerrar")))
+        Dim copiar = Sub(grupoId As Integer)
+                         Drive(Sub() sys.ContactoAdmin.AdminDialog_GrupoActivo(grupoId, True, False, 0),
+                               OnGrid("Contactos", Sub(g) Menu(g, "Co&piar al portapapeles")),
+                               Answer("Proceso satisfactorio", DialogResult.OK),
+                               OnGrid("Contactos", Sub(g) Click(g, "&Cerrar")))
+                     End Sub
+        copiar(1)
         Assert.Equal("1" & vbTab & "Beto" & vbTab & "beto@correo.example" & vbTab & vbCr & "2" & vbTab & "Carla" & vbTab & "carla@correo.example" & vbTab & vbCr, Clipboard.GetText())
         ' A group with no contacts leaves the clipboard empty.
-        Drive(Sub() sys.ContactoAdmin.AdminDialog_GrupoActivo(9, True, False, 0),
-              OnGrid("Contactos", Sub(g) Menu(g, "Co&piar al portapapeles")),
-              Answer("Proceso satisfactorio", DialogResult.OK),
-              OnGrid("Contactos", Sub(g) Click(g, "&Cerrar")))
+        copiar(9)
         Assert.False(Clipboard.ContainsText())
     End Sub
 
